@@ -1,0 +1,99 @@
+Imports System.Collections.Concurrent
+Imports System.IO
+Imports System.Net
+Imports Xunit
+
+' Starts the stand-in registry on loopback and sends the program's requests to it through a proxy,
+' as http_proxy does for the program.
+Public Class RegistryServer
+    Implements IDisposable
+
+    Public ReadOnly Lines As New BlockingCollection(Of String)
+    Private ReadOnly Server As Process
+
+    Public Sub New()
+        Dim exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UddiRegistry.exe")
+        Server = Process.Start(New ProcessStartInfo("mono", exe & " 8089") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        AddHandler Server.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing Then Lines.Add(e.Data)
+        Server.BeginOutputReadLine()
+        Lines.TryTake(Nothing, 10000)
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:8089")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Server.Kill()
+    End Sub
+End Class
+
+' Drives frmUddi as the program builds it against the data in registry.xml.
+Public Class FormTests
+    Implements IClassFixture(Of RegistryServer)
+
+    Private ReadOnly Registry As RegistryServer
+
+    Public Sub New(ByVal registry As RegistryServer)
+        Me.Registry = registry
+    End Sub
+
+    ' Shows the form, types the term, checks the option and clicks Submit.
+    Private Shared Function Search(ByVal term As String, ByVal optionName As String) As frmUddi
+        Dim form As New frmUddi
+        form.Show()
+        form.Controls("txtSearch").Text = term
+        CType(form.Controls(optionName), RadioButton).Checked = True
+        CType(form.Controls("btnSubmit"), Button).PerformClick()
+        Return form
+    End Function
+
+    Private Shared Function Texts(ByVal nodes As TreeNodeCollection) As String()
+        Return nodes.Cast(Of TreeNode).Select(Function(node) node.Text).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub BusinessSearchShowsEachMatchingBusiness()
+        Using form = Search("MiraLix", "optBusName")
+            Dim tree As TreeView = form.Controls("trvUddi")
+            Assert.Equal({"MiraLix Software", "Miralix Consulting"}, Texts(tree.Nodes))
+            Assert.Equal({"Descriptions(1)", "Services(2)"}, Texts(tree.Nodes(0).Nodes))
+            Assert.Equal({"Order and catalog services"}, Texts(tree.Nodes(0).Nodes(0).Nodes))
+            Dim services = tree.Nodes(0).Nodes(1).Nodes
+            Assert.Equal({"Order Service", "Catalog Service"}, Texts(services))
+            Assert.Equal("8d3c4b10-5a1e-4c2f-9b70-0a1c2e3f4101", services(0).Tag)
+            Assert.Equal("8d3c4b10-5a1e-4c2f-9b70-0a1c2e3f4102", services(1).Tag)
+            Assert.Equal({"Descriptions(1)"}, Texts(tree.Nodes(1).Nodes))
+
+            form.Controls("txtSearch").Text = "Contoso"
+            CType(form.Controls("btnSubmit"), Button).PerformClick()
+            Assert.Equal({"No Businesses were found"}, Texts(tree.Nodes))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TModelSearchShowsEachMatchingTModel()
+        Using form = Search("MiraLix", "optTModel")
+            Dim tree As TreeView = form.Controls("trvUddi")
+            Assert.Equal({"MiraLix-com:orders", "MiraLix-com:catalog"}, Texts(tree.Nodes))
+            Assert.Equal("uuid:6e1f2a30-7b4c-4d5e-8f60-1b2c3d4e5001", tree.Nodes(0).Tag)
+            Assert.Equal("uuid:6e1f2a30-7b4c-4d5e-8f60-1b2c3d4e5002", tree.Nodes(1).Tag)
+
+            form.Controls("txtSearch").Text = "Contoso"
+            CType(form.Controls("btnSubmit"), Button).PerformClick()
+            Assert.Equal({"No tModels were found"}, Texts(tree.Nodes))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SubmitGoesToTheChosenRegistry()
+        Using form As New frmUddi
+            form.Show()
+            Dim registryList As ComboBox = form.Controls("cboRegistry")
+            registryList.SelectedIndex = 1
+            While Registry.Lines.TryTake(Nothing)
+            End While
+            CType(form.Controls("btnSubmit"), Button).PerformClick()
+            Dim line As String = Nothing
+            Assert.True(Registry.Lines.TryTake(line, 10000))
+            Assert.Equal(registryList.Items(1) & " find_business", line)
+        End Using
+    End Sub
+End Class
