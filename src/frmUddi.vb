@@ -144,30 +144,30 @@ Partial Public Class frmUddi
             descNode = New TreeNode("Descriptions(" & bService.Descriptions.Count & ")")
             For Each serviceDesc In bService.Descriptions
                 descNode.Nodes.Add(serviceDesc.Text)
-                Me.trvUddi.SelectedNode.Nodes.Add(descNode)
+            Next
+            Me.trvUddi.SelectedNode.Nodes.Add(descNode)
 
-                bindingNode = New TreeNode()
-                bindingNode.Text = "Bindings(" & bService.BindingTemplates.Count & ")"
+            bindingNode = New TreeNode()
+            bindingNode.Text = "Bindings(" & bService.BindingTemplates.Count & ")"
 
-                For Each bTemp In bService.BindingTemplates
-                    tempNode = New TreeNode
-                    For Each bindingDesc In bTemp.Descriptions
-                        tempNode.Text = bindingDesc.Text
-
-                        If Not bTemp.AccessPoint Is Nothing Then
-                            tempNode.Nodes.Add(bTemp.AccessPoint.URLType.ToString)
-                            tempNode.Nodes(0).Nodes.Add(bTemp.AccessPoint.Text)
-                        End If
-
-                        If bTemp.TModelInstanceDetail.TModelInstanceInfos.Count > 0 Then
-                            tempNode.Nodes.Add("Binding Signatures(" & bTemp.TModelInstanceDetail.TModelInstanceInfos.Count & ")")
-                            For Each tiii In bTemp.TModelInstanceDetail.TModelInstanceInfos
-                                tempNode.Nodes(1).Nodes.Add(tiii.TModelKey)
-                            Next
-                            bindingNode.Nodes.Add(tempNode)
-                        End If
-                    Next
+            For Each bTemp In bService.BindingTemplates
+                tempNode = New TreeNode
+                For Each bindingDesc In bTemp.Descriptions
+                    tempNode.Text = bindingDesc.Text
                 Next
+
+                If Not bTemp.AccessPoint Is Nothing Then
+                    tempNode.Nodes.Add(bTemp.AccessPoint.URLType.ToString)
+                    tempNode.Nodes(0).Nodes.Add(bTemp.AccessPoint.Text)
+                End If
+
+                If bTemp.TModelInstanceDetail.TModelInstanceInfos.Count > 0 Then
+                    tempNode.Nodes.Add("Binding Signatures(" & bTemp.TModelInstanceDetail.TModelInstanceInfos.Count & ")")
+                    For Each tiii In bTemp.TModelInstanceDetail.TModelInstanceInfos
+                        tempNode.Nodes(1).Nodes.Add(tiii.TModelKey)
+                    Next
+                    bindingNode.Nodes.Add(tempNode)
+                End If
             Next
             Me.trvUddi.SelectedNode.Nodes.Add(bindingNode)
         Next
@@ -231,14 +231,14 @@ Partial Public Class frmUddi
             descNode = New TreeNode("Descriptions(" & tModel.Descriptions.Count & ")")
             For Each tModelDesc In tModel.Descriptions
                 descNode.Nodes.Add(tModelDesc.Text)
-                docNode = New TreeNode("Overview Document")
-                For Each docDesc In tModel.OverviewDoc.Descriptions
-                    docNode.Nodes.Add(docDesc.Text)
-                Next
-                docNode.Nodes.Add(tModel.OverviewDoc.OverviewURL)
-                Me.trvUddi.SelectedNode.Nodes.Add(descNode)
-                Me.trvUddi.SelectedNode.Nodes.Add(docNode)
             Next
+            docNode = New TreeNode("Overview Document")
+            For Each docDesc In tModel.OverviewDoc.Descriptions
+                docNode.Nodes.Add(docDesc.Text)
+            Next
+            docNode.Nodes.Add(tModel.OverviewDoc.OverviewURL)
+            Me.trvUddi.SelectedNode.Nodes.Add(descNode)
+            Me.trvUddi.SelectedNode.Nodes.Add(docNode)
 
         Next
 

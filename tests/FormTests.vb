@@ -96,4 +96,49 @@ Public Class FormTests
             Assert.Equal(registryList.Items(1) & " find_business", line)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SelectingAServiceShowsItsDetails()
+        Using form = Search("MiraLix", "optBusName")
+            Dim tree As TreeView = form.Controls("trvUddi")
+            Dim services = tree.Nodes(0).Nodes(1).Nodes
+            tree.SelectedNode = services(0)
+            Assert.Equal({"Descriptions(2)", "Bindings(2)"}, Texts(services(0).Nodes))
+            Assert.Equal({"Takes orders", "Reports the state of an order"}, Texts(services(0).Nodes(0).Nodes))
+            Assert.Equal({"SOAP endpoint", "Mail endpoint"}, Texts(services(0).Nodes(1).Nodes))
+            Dim binding = services(0).Nodes(1).Nodes(0)
+            Assert.Equal({"Http", "Binding Signatures(2)"}, Texts(binding.Nodes))
+            Assert.Equal({"http://orders.example.com/soap"}, Texts(binding.Nodes(0).Nodes))
+            Assert.Equal({"uuid:6e1f2a30-7b4c-4d5e-8f60-1b2c3d4e5001", "uuid:6e1f2a30-7b4c-4d5e-8f60-1b2c3d4e5002"}, Texts(binding.Nodes(1).Nodes))
+
+            tree.SelectedNode = services(1)
+            Assert.Equal({"Descriptions(0)", "Bindings(1)"}, Texts(services(1).Nodes))
+            binding = services(1).Nodes(1).Nodes(0)
+            Assert.Equal({"Https", "Binding Signatures(1)"}, Texts(binding.Nodes))
+            Assert.Equal({"https://catalog.example.com/soap"}, Texts(binding.Nodes(0).Nodes))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SelectingATModelShowsItsDetails()
+        Using form = Search("MiraLix", "optTModel")
+            Dim tree As TreeView = form.Controls("trvUddi")
+            tree.SelectedNode = tree.Nodes(0)
+            Assert.Equal({"Descriptions(2)", "Overview Document"}, Texts(tree.Nodes(0).Nodes))
+            Assert.Equal({"Order interface", "WSDL description of the order service"}, Texts(tree.Nodes(0).Nodes(0).Nodes))
+            Assert.Equal({"The order service's WSDL", "http://orders.example.com/orders.wsdl"}, Texts(tree.Nodes(0).Nodes(1).Nodes))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SelectingAHeaderAddsNothing()
+        Using form = Search("MiraLix", "optBusName")
+            Dim tree As TreeView = form.Controls("trvUddi")
+            Dim headers = tree.Nodes(0).Nodes
+            tree.SelectedNode = headers(0)
+            tree.SelectedNode = headers(1)
+            Assert.Equal(1, headers(0).Nodes.Count)
+            Assert.Equal(0, headers(1).Nodes(0).Nodes.Count + headers(1).Nodes(1).Nodes.Count)
+        End Using
+    End Sub
 End Class
