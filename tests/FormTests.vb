@@ -35,11 +35,10 @@ Public Class FormTests
         Me.Registry = registry
     End Sub
 
-    ' Shows the form, types the term, checks the option and clicks Submit.
-    Private Shared Function Search(ByVal term As String, ByVal optionName As String) As frmUddi
+    ' Shows the form, checks the option and clicks Submit to search for the default term, MiraLix.
+    Private Shared Function Search(ByVal optionName As String) As frmUddi
         Dim form As New frmUddi
         form.Show()
-        form.Controls("txtSearch").Text = term
         CType(form.Controls(optionName), RadioButton).Checked = True
         CType(form.Controls("btnSubmit"), Button).PerformClick()
         Return form
@@ -51,7 +50,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub BusinessSearchShowsEachMatchingBusiness()
-        Using form = Search("MiraLix", "optBusName")
+        Using form = Search("optBusName")
             Dim tree As TreeView = form.Controls("trvUddi")
             Assert.Equal({"MiraLix Software", "Miralix Consulting"}, Texts(tree.Nodes))
             Assert.Equal({"Descriptions(1)", "Services(2)"}, Texts(tree.Nodes(0).Nodes))
@@ -70,7 +69,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub TModelSearchShowsEachMatchingTModel()
-        Using form = Search("MiraLix", "optTModel")
+        Using form = Search("optTModel")
             Dim tree As TreeView = form.Controls("trvUddi")
             Assert.Equal({"MiraLix-com:orders", "MiraLix-com:catalog"}, Texts(tree.Nodes))
             Assert.Equal("uuid:6e1f2a30-7b4c-4d5e-8f60-1b2c3d4e5001", tree.Nodes(0).Tag)
@@ -99,7 +98,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub SelectingAServiceShowsItsDetails()
-        Using form = Search("MiraLix", "optBusName")
+        Using form = Search("optBusName")
             Dim tree As TreeView = form.Controls("trvUddi")
             Dim services = tree.Nodes(0).Nodes(1).Nodes
             tree.SelectedNode = services(0)
@@ -121,7 +120,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub SelectingATModelShowsItsDetails()
-        Using form = Search("MiraLix", "optTModel")
+        Using form = Search("optTModel")
             Dim tree As TreeView = form.Controls("trvUddi")
             tree.SelectedNode = tree.Nodes(0)
             Assert.Equal({"Descriptions(2)", "Overview Document"}, Texts(tree.Nodes(0).Nodes))
@@ -132,7 +131,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub SelectingAHeaderAddsNothing()
-        Using form = Search("MiraLix", "optBusName")
+        Using form = Search("optBusName")
             Dim tree As TreeView = form.Controls("trvUddi")
             Dim headers = tree.Nodes(0).Nodes
             tree.SelectedNode = headers(0)
