@@ -49,17 +49,15 @@ Partial Public Class frmUddi
 
     Private Sub trvUddi_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles trvUddi.AfterSelect
 
-        Const Bus As Boolean = True
-
         ' Only nodes holding a service or tModel key have a tag. Header, description and
-        ' placeholder nodes stop here.
-        If Me.trvUddi.SelectedNode.Tag Is Nothing Then
+        ' placeholder nodes stop here, and so does a node whose details are already shown.
+        If Me.trvUddi.SelectedNode.Tag Is Nothing OrElse Me.trvUddi.SelectedNode.Nodes.Count > 0 Then
             Exit Sub
         End If
 
-        ' The detail query follows the option that is checked now, so the tag must hold the
-        ' matching kind of key.
-        If Me.optBusName.Checked = Bus Then
+        ' The node's place tells the kind of key in its tag, whichever option is checked now:
+        ' service nodes sit under a business's Services node, tModel nodes at the top.
+        If Me.trvUddi.SelectedNode.Level > 0 Then
             Call Me.get_serviceDetail()
         Else
             Call Me.get_tmodelDetail()
@@ -76,12 +74,17 @@ Partial Public Class frmUddi
         Dim bList As Microsoft.Uddi.BusinessList
         Dim desc As Api.Description
 
-        ' Begin update
-        Me.trvUddi.BeginUpdate()
-
         find.Name = Me.txtSearch.Text
         ' This call waits for the registry's reply. The old results stay until it returns.
-        bList = find.Send
+        Try
+            bList = find.Send
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Exit Sub
+        End Try
+
+        ' Begin update once the reply is in, so a failed call cannot leave the tree frozen
+        Me.trvUddi.BeginUpdate()
 
         'Clear current nodes on tree
         Me.trvUddi.Nodes.Clear()
@@ -137,7 +140,12 @@ Partial Public Class frmUddi
 
         'Set the key to query
         getServ.ServiceKeys.Add(Me.trvUddi.SelectedNode.Tag.ToString)
-        sDetail = getServ.Send
+        Try
+            sDetail = getServ.Send
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Exit Sub
+        End Try
 
         ' Add syntax
         For Each bService In sDetail.BusinessServices
@@ -164,10 +172,10 @@ Partial Public Class frmUddi
                 If bTemp.TModelInstanceDetail.TModelInstanceInfos.Count > 0 Then
                     tempNode.Nodes.Add("Binding Signatures(" & bTemp.TModelInstanceDetail.TModelInstanceInfos.Count & ")")
                     For Each tiii In bTemp.TModelInstanceDetail.TModelInstanceInfos
-                        tempNode.Nodes(1).Nodes.Add(tiii.TModelKey)
+                        tempNode.LastNode.Nodes.Add(tiii.TModelKey)
                     Next
-                    bindingNode.Nodes.Add(tempNode)
                 End If
+                bindingNode.Nodes.Add(tempNode)
             Next
             Me.trvUddi.SelectedNode.Nodes.Add(bindingNode)
         Next
@@ -181,11 +189,16 @@ Partial Public Class frmUddi
         Dim find As New Microsoft.Uddi.FindTModel
         Dim tList As TModelList
 
-        Me.trvUddi.BeginUpdate()
-
         find.Name = Me.txtSearch.Text
 
-        tList = find.Send
+        Try
+            tList = find.Send
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Exit Sub
+        End Try
+
+        Me.trvUddi.BeginUpdate()
 
         Me.trvUddi.Nodes.Clear()
 
@@ -223,7 +236,12 @@ Partial Public Class frmUddi
         'Set the key to query
         getDetail.TModelKeys.Add(Me.trvUddi.SelectedNode.Tag.ToString)
 
-        tDetail = getDetail.Send
+        Try
+            tDetail = getDetail.Send
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Exit Sub
+        End Try
 
         'Add syntax 
         For Each tModel In tDetail.TModels

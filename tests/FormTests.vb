@@ -44,6 +44,25 @@ Public Class FormTests
         Return form
     End Function
 
+    ' Runs the action while the registry can't be reached; tells whether a message box reported it.
+    Private Shared Function Unreachable(ByVal action As Action) As Boolean
+        Dim proxy = WebRequest.DefaultWebProxy
+        Dim closer As New Timer With {.Interval = 100, .Enabled = True}
+        Dim reported = False
+        AddHandler closer.Tick, Sub()
+                                    Dim box = Application.OpenForms(Application.OpenForms.Count - 1)
+                                    If Not TypeOf box Is frmUddi Then reported = True : box.Close()
+                                End Sub
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:1")
+        Try
+            action()
+        Finally
+            closer.Dispose()
+            WebRequest.DefaultWebProxy = proxy
+        End Try
+        Return reported
+    End Function
+
     Private Shared Function Texts(ByVal nodes As TreeNodeCollection) As String()
         Return nodes.Cast(Of TreeNode).Select(Function(node) node.Text).ToArray()
     End Function
@@ -61,6 +80,12 @@ Public Class FormTests
             Assert.Equal("8d3c4b10-5a1e-4c2f-9b70-0a1c2e3f4102", services(1).Tag)
             Assert.Equal({"Descriptions(1)"}, Texts(tree.Nodes(1).Nodes))
 
+            ' A tree left inside BeginUpdate lays out no new node.
+            Dim submit As Button = form.Controls("btnSubmit")
+            Assert.True(Unreachable(AddressOf submit.PerformClick))
+            submit.PerformClick()
+            Assert.True(tree.Nodes(1).IsVisible)
+
             form.Controls("txtSearch").Text = "Contoso"
             CType(form.Controls("btnSubmit"), Button).PerformClick()
             Assert.Equal({"No Businesses were found"}, Texts(tree.Nodes))
@@ -74,6 +99,11 @@ Public Class FormTests
             Assert.Equal({"MiraLix-com:orders", "MiraLix-com:catalog"}, Texts(tree.Nodes))
             Assert.Equal("uuid:6e1f2a30-7b4c-4d5e-8f60-1b2c3d4e5001", tree.Nodes(0).Tag)
             Assert.Equal("uuid:6e1f2a30-7b4c-4d5e-8f60-1b2c3d4e5002", tree.Nodes(1).Tag)
+
+            Dim submit As Button = form.Controls("btnSubmit")
+            Assert.True(Unreachable(AddressOf submit.PerformClick))
+            submit.PerformClick()
+            Assert.True(tree.Nodes(1).IsVisible)
 
             form.Controls("txtSearch").Text = "Contoso"
             CType(form.Controls("btnSubmit"), Button).PerformClick()
@@ -101,6 +131,7 @@ Public Class FormTests
         Using form = Search("optBusName")
             Dim tree As TreeView = form.Controls("trvUddi")
             Dim services = tree.Nodes(0).Nodes(1).Nodes
+            Assert.True(Unreachable(Sub() tree.SelectedNode = services(1)))
             tree.SelectedNode = services(0)
             Assert.Equal({"Descriptions(2)", "Bindings(2)"}, Texts(services(0).Nodes))
             Assert.Equal({"Takes orders", "Reports the state of an order"}, Texts(services(0).Nodes(0).Nodes))
@@ -110,11 +141,17 @@ Public Class FormTests
             Assert.Equal({"http://orders.example.com/soap"}, Texts(binding.Nodes(0).Nodes))
             Assert.Equal({"uuid:6e1f2a30-7b4c-4d5e-8f60-1b2c3d4e5001", "uuid:6e1f2a30-7b4c-4d5e-8f60-1b2c3d4e5002"}, Texts(binding.Nodes(1).Nodes))
 
+            ' The node, not the option checked now, tells the kind of key.
+            CType(form.Controls("optTModel"), RadioButton).Checked = True
             tree.SelectedNode = services(1)
-            Assert.Equal({"Descriptions(0)", "Bindings(1)"}, Texts(services(1).Nodes))
+            Assert.Equal({"Descriptions(0)", "Bindings(2)"}, Texts(services(1).Nodes))
             binding = services(1).Nodes(1).Nodes(0)
             Assert.Equal({"Https", "Binding Signatures(1)"}, Texts(binding.Nodes))
             Assert.Equal({"https://catalog.example.com/soap"}, Texts(binding.Nodes(0).Nodes))
+            ' A hosting redirector binding has no access point.
+            binding = services(1).Nodes(1).Nodes(1)
+            Assert.Equal({"Binding Signatures(1)"}, Texts(binding.Nodes))
+            Assert.Equal({"uuid:6e1f2a30-7b4c-4d5e-8f60-1b2c3d4e5002"}, Texts(binding.Nodes(0).Nodes))
         End Using
     End Sub
 
@@ -122,10 +159,15 @@ Public Class FormTests
     Public Sub SelectingATModelShowsItsDetails()
         Using form = Search("optTModel")
             Dim tree As TreeView = form.Controls("trvUddi")
+            Assert.True(Unreachable(Sub() tree.SelectedNode = tree.Nodes(1)))
             tree.SelectedNode = tree.Nodes(0)
             Assert.Equal({"Descriptions(2)", "Overview Document"}, Texts(tree.Nodes(0).Nodes))
             Assert.Equal({"Order interface", "WSDL description of the order service"}, Texts(tree.Nodes(0).Nodes(0).Nodes))
             Assert.Equal({"The order service's WSDL", "http://orders.example.com/orders.wsdl"}, Texts(tree.Nodes(0).Nodes(1).Nodes))
+
+            CType(form.Controls("optBusName"), RadioButton).Checked = True
+            tree.SelectedNode = tree.Nodes(1)
+            Assert.Equal({"Descriptions(0)", "Overview Document"}, Texts(tree.Nodes(1).Nodes))
         End Using
     End Sub
 
