@@ -87,7 +87,7 @@ Public Class FormTests
             Assert.True(tree.Nodes(1).IsVisible)
 
             form.Controls("txtSearch").Text = "Contoso"
-            CType(form.Controls("btnSubmit"), Button).PerformClick()
+            submit.PerformClick()
             Assert.Equal({"No Businesses were found"}, Texts(tree.Nodes))
         End Using
     End Sub
@@ -106,7 +106,7 @@ Public Class FormTests
             Assert.True(tree.Nodes(1).IsVisible)
 
             form.Controls("txtSearch").Text = "Contoso"
-            CType(form.Controls("btnSubmit"), Button).PerformClick()
+            submit.PerformClick()
             Assert.Equal({"No tModels were found"}, Texts(tree.Nodes))
         End Using
     End Sub
