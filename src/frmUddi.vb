@@ -231,7 +231,7 @@ Partial Public Class frmUddi
         Dim tDetail As Microsoft.Uddi.TModelDetail
         Dim tModel As ServiceType.TModel
         Dim descNode, docNode As TreeNode
-        Dim docDesc, owDesc, tModelDesc As Api.Description
+        Dim docDesc, tModelDesc As Api.Description
 
         'Set the key to query
         getDetail.TModelKeys.Add(Me.trvUddi.SelectedNode.Tag.ToString)
