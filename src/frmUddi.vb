@@ -33,13 +33,11 @@ Partial Public Class frmUddi
 #Region " Event Handlers "
     Private Sub btnSubmit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSubmit.Click
 
-        Const Bus As Boolean = True
-
         Inquire.AuthenticationMode = AuthenticationMode.Anonymous
         ' The URL is set on every submit, so a change of registry takes effect on the next search.
         Inquire.Url = Me.cboRegistry.SelectedItem.ToString
 
-        If Me.optBusName.Checked = Bus Then
+        If Me.optBusName.Checked Then
             Call Me.find_business()
         Else
             Call Me.find_tmodel()
